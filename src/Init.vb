@@ -50,7 +50,7 @@ Public Class Init
         ' Chromium folder does not exist.
         Dim Folders As String() = System.IO.Directory.GetFiles(GetLocalAppData() + "\Chromium", "nacl64.exe", IO.SearchOption.AllDirectories)
         For i As Integer = 0 To Folders.Length - 1
-            Folders(i) = Folders(i).Replace("\nacl64.exe", "")
+            Folders(i) = IO.Path.GetDirectoryName(Folders(i))
         Next
         Return Folders
     End Function

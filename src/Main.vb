@@ -245,7 +245,7 @@ Public Class Main
             If ChromiumFolders.Length <= 1 Then Exit Sub
 
             For Each BinFolder In ChromiumFolders
-                FolderVerInt = Convert.ToInt32(BinFolder.Substring(BinFolder.LastIndexOf("\") + 1).Replace(".", ""))
+                FolderVerInt = Convert.ToInt32(IO.Path.GetFileName(BinFolder).Replace(".", ""))
                 ' Lower bin folder values indicate older versions
                 ' When booting into a new version of Chromium, the last version's DLLs should exist as well.
                 If FolderVerInt < InstalledBuildInt Then
@@ -527,5 +527,7 @@ Public Class Main
         Me.Dispose()
     End Sub
 
-    Private Declare Sub Sleep Lib "kernel32" (ByVal dwMilliseconds As Integer)
+    Private Sub Sleep(ByVal dwMilliseconds As Integer)
+        System.Threading.Thread.Sleep(dwMilliseconds)
+    End Sub
 End Class
