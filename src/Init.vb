@@ -44,6 +44,10 @@ Public Class Init
         GetTempPath = Environment.GetEnvironmentVariable("TEMP")
     End Function
 
+    Friend Shared Function GetBuildServer() As String
+        GetBuildServer = If(Environment.GetEnvironmentVariable("BUILD_SERVER"), "https://build.chromium.org/f/buildbot")
+    End Function
+
     Friend Shared Function GetChromiumBinFolders() As String()
         ' Each build folder is found by the nacl64.exe it contains, and cutting off the file name
         ' leaves that folder. Returns an empty array when nothing matches; throws when the
@@ -239,9 +243,9 @@ Public Class Init
         ' Source 1 reads from the snapshot tree; 0, a missing value or any other value reads from
         ' the continuous tree.
         If Source = 1 Then
-            Return "https://build.chromium.org/f/buildbot/snapshots/chromium-rel-xp/LATEST"
+            Return GetBuildServer() + "/snapshots/chromium-rel-xp/LATEST"
         Else
-            Return "https://build.chromium.org/f/buildbot/continuous/win/LATEST/REVISION"
+            Return GetBuildServer() + "/continuous/win/LATEST/REVISION"
         End If
     End Function
 
@@ -250,7 +254,7 @@ Public Class Init
     ''' there.
     ''' </summary>
     Friend Shared Function GetSnapshotURL(ByVal BuildVer As Integer) As String
-        Return "https://build.chromium.org/f/buildbot/snapshots/chromium-rel-xp/" + BuildVer.ToString
+        Return GetBuildServer() + "/snapshots/chromium-rel-xp/" + BuildVer.ToString
     End Function
 
     Friend Shared Function GetDownloadURL(ByVal BuildVer As Integer) As String
@@ -260,7 +264,7 @@ Public Class Init
         If Source = 1 Then
             Return GetSnapshotURL(BuildVer) + "/mini_installer.exe"
         Else
-            Return "https://build.chromium.org/f/buildbot/continuous/win/LATEST/mini_installer.exe"
+            Return GetBuildServer() + "/continuous/win/LATEST/mini_installer.exe"
         End If
     End Function
     Friend Shared Function GetSource() As Byte
