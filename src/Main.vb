@@ -341,9 +341,19 @@ Public Class Main
                 Exit Sub
         End Select
 
-        NotifyIcon.BalloonTipTitle = "Chromium Updater"
-        NotifyIcon.BalloonTipText = Msg
-        NotifyIcon.ShowBalloonTip(5000)
+        Try
+            ' InvokeRequired compares the thread ID of the calling thread to the thread ID of the parent thread, and returns true if they do not match
+            ' (the balloon closes itself only on the thread that shows it)
+            If Me.InvokeRequired Then
+                Dim d As New SetByteCallback(AddressOf ShowNotifyBalloonTip)
+                Me.Invoke(d, New Object() {TipID})
+            Else
+                NotifyIcon.BalloonTipTitle = "Chromium Updater"
+                NotifyIcon.BalloonTipText = Msg
+                NotifyIcon.ShowBalloonTip(5000)
+            End If
+        Catch
+        End Try
     End Sub
 
     Private Delegate Sub SetTextCallback(ByVal Text As String)
@@ -525,6 +535,11 @@ Public Class Main
 
     Private Sub ToolStripExit_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ToolStripExit.Click
         Me.Dispose()
+    End Sub
+
+    Private Sub Main_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+        ' Remove the tray icon with the form (Mono's NotifyIcon is not in the components container)
+        NotifyIcon.Dispose()
     End Sub
 
     Private Sub Sleep(ByVal dwMilliseconds As Integer)
