@@ -205,6 +205,44 @@ Public Class ProgramTests
         Assert.Equal(101, Updater("InstalledBuild"))
         Assert.False(Directory.Exists(Path.Combine(Versions, "5.0.100.0")))
         Assert.True(File.Exists(Path.Combine(Versions, "5.0.101.0", "pdf.dll")))
+
+        ' The install's balloon goes by itself, and "Open Updater" then opens the hidden window again.
+        OnUi(Sub() Window.Close())
+        Assert.True(WaitFor(Function() OnUi(Function()
+                                                 Window.ToolStripOpen.PerformClick()
+                                                 Return Window.Visible
+                                             End Function)))
+    End Sub
+
+    <Fact>
+    Public Sub QuitAfterUpdateEndsTheProgramOnceTheUpdateIsInstalled()
+        SetValue(ShellFoldersKey, "Local AppData", LocalAppData)
+        SetUpdater("InstalledBuild", 100)
+        SetUpdater("QuitAfterUpdate", 1)
+        Serve("continuous/win/LATEST/REVISION", Text.Encoding.ASCII.GetBytes("101"))
+        Serve("continuous/win/LATEST/mini_installer.exe", File.ReadAllBytes(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "MiniInstaller.exe")))
+        ' A program of its own, as the user starts it; only it is given the build server, and a temp
+        ' folder of its own, where the test's window doesn't delete the files that it fails to fetch.
+        Dim Start As New ProcessStartInfo("mono", String.Format("""{0}"" -autorun -silent", Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "chromeupd.exe"))) With {.UseShellExecute = False}
+        Start.EnvironmentVariables("BUILD_SERVER") = ServerURL
+        Start.EnvironmentVariables("TEMP") = Directory.CreateDirectory(Path.Combine(Temp, "quit")).FullName
+        Using UpdaterProcess As Process = Process.Start(Start)
+            Try
+                Assert.True(UpdaterProcess.WaitForExit(30000))
+                Assert.Equal(0, UpdaterProcess.ExitCode)
+            Finally
+                If Not UpdaterProcess.HasExited Then UpdaterProcess.Kill()
+            End Try
+        End Using
+        Assert.Equal(101, Updater("InstalledBuild"))
+    End Sub
+
+    <Fact>
+    Public Sub ExitUpdaterEndsTheProgramAndTakesItsIconOutOfTheTray()
+        Dim Window As Main = Program()
+        OnUi(Sub() Window.ToolStripExit.PerformClick())
+        Assert.True(Window.IsDisposed)
+        Assert.Null(Window.NotifyIcon.Icon)
     End Sub
 
     ''' <summary>Opens the settings dialog from the tray menu, as the user does.</summary>
