@@ -525,6 +525,7 @@ Public Class Main
         ' If the user closes Windows with the program running, allow the form to close (so it can save settings)
         If e.CloseReason = CloseReason.WindowsShutDown Or e.CloseReason = CloseReason.TaskManagerClosing Then
             Me.Dispose()
+            Exit Sub
         End If
 
         ' Otherwise (e.g. user clicks the X), disable the termination of the application by reversing the results of the form closing

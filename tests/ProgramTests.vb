@@ -238,9 +238,19 @@ Public Class ProgramTests
     End Sub
 
     <Fact>
-    Public Sub ExitUpdaterEndsTheProgramAndTakesItsIconOutOfTheTray()
+    Public Sub ExitUpdaterOrWindowsShuttingDownEndsTheProgramAndTakesItsIconOutOfTheTray()
+        ' No update check runs: in this process an ended window's thread goes on, where a program's ends with it.
+        SetUpdater("NextCheck", Date.Now.AddDays(1))
         Dim Window As Main = Program()
         OnUi(Sub() Window.ToolStripExit.PerformClick())
+        Assert.True(Window.IsDisposed)
+        Assert.Null(Window.NotifyIcon.Icon)
+
+        ' Started again, the program lets Windows close it and go on shutting down.
+        Window = Program()
+        Dim Closing As New FormClosingEventArgs(CloseReason.WindowsShutDown, False)
+        OnUi(Sub() GetType(Form).GetMethod("OnFormClosing", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Window, {Closing}))
+        Assert.False(Closing.Cancel)
         Assert.True(Window.IsDisposed)
         Assert.Null(Window.NotifyIcon.Icon)
     End Sub

@@ -81,13 +81,13 @@ Friend Module TestHost
         Return GetValue(UpdaterKey, Name)
     End Function
 
-    ''' <summary>The main window, created and run by the program's own My.Application.</summary>
+    ''' <summary>The main window, created and run by the program's own My.Application; started again once it is disposed.</summary>
     Friend Function Program() As Main
-        If Window Is Nothing Then
+        If Window Is Nothing OrElse Window.IsDisposed Then
             Dim Started As New ManualResetEvent(False)
             Dim UI As New Thread(
                 Sub()
-                    AddHandler Application.Idle, Sub() If Window Is Nothing Then Window = Global.Chromium_Updater.My.MyProject.Forms.Main : Started.Set()
+                    AddHandler Application.Idle, Sub() If Not Started.WaitOne(0) Then Window = Global.Chromium_Updater.My.MyProject.Forms.Main : Started.Set()
                     Global.Chromium_Updater.My.MyProject.Application.Run(New String() {})
                 End Sub) With {.IsBackground = True}
             UI.SetApartmentState(ApartmentState.STA)
