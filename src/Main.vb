@@ -233,22 +233,22 @@ Public Class Main
 
     Private Shared Sub DeleteOldAppFolders()
         Dim ChromiumFolders() As String
-        Dim InstalledBuildInt, FolderVerInt As Integer
+        Dim InstalledVersion, FolderVersion As Version
 
         Try
             ChromiumFolders = GetChromiumBinFolders()
 
-            ' Extract the new build number
-            InstalledBuildInt = Convert.ToInt32(GetInstalledVer.Replace(".", ""))
+            ' Extract the new version
+            InstalledVersion = New Version(GetInstalledVer)
 
             ' Delete nothing if the program doesn't know what folders are installed
             If ChromiumFolders.Length <= 1 Then Exit Sub
 
             For Each BinFolder In ChromiumFolders
-                FolderVerInt = Convert.ToInt32(IO.Path.GetFileName(BinFolder).Replace(".", ""))
+                FolderVersion = New Version(IO.Path.GetFileName(BinFolder))
                 ' Lower bin folder values indicate older versions
                 ' When booting into a new version of Chromium, the last version's DLLs should exist as well.
-                If FolderVerInt < InstalledBuildInt Then
+                If FolderVersion < InstalledVersion Then
                     DeleteAllSubFolders(FolderToDelete:=BinFolder)
                 End If
             Next

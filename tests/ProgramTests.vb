@@ -182,6 +182,8 @@ Public Class ProgramTests
         SetValue("Software\Chromium", "pv", "5.0.100.0")
         Dim Versions As String = Path.Combine(LocalAppData, "Chromium", "Application")
         WriteFile(Path.Combine(Versions, "5.0.100.0", "nacl64.exe"))
+        ' Older, though its parts have more digits than the new 5.0.101.0
+        WriteFile(Path.Combine(Versions, "4.1.249.1064", "nacl64.exe"))
         WriteFile(Path.Combine(LocalAppData, "Google", "Chrome", "Application", "4.0.0.0", "pdf.dll"))
         SetUpdater("InstalledBuild", 100)
         SetUpdater("UseChromePdf", 1)
@@ -204,6 +206,7 @@ Public Class ProgramTests
         Assert.Equal("5.0.101.0", OnUi(Function() Window.InstalledVer.Text))
         Assert.Equal(101, Updater("InstalledBuild"))
         Assert.False(Directory.Exists(Path.Combine(Versions, "5.0.100.0")))
+        Assert.False(Directory.Exists(Path.Combine(Versions, "4.1.249.1064")))
         Assert.True(File.Exists(Path.Combine(Versions, "5.0.101.0", "pdf.dll")))
 
         ' The install's balloon goes by itself, and "Open Updater" then opens the hidden window again.
