@@ -281,7 +281,7 @@ Public Class Main
             Dim GcswfPath(0), GcswfDest As String
             GcswfPath(0) = GetChromeFlash()
             GcswfDest = GetChromiumBinFolders()(0) & "\gcswf32.dll"
-            If IO.File.Exists(GcswfPath(0)) = True Then IO.File.Copy(GcswfPath(0), GcswfDest)
+            If IO.File.Exists(GcswfPath(0)) = True Then IO.File.Copy(GcswfPath(0), GcswfDest, True)
         Catch
         End Try
     End Sub
@@ -303,7 +303,7 @@ Public Class Main
             Dim PdfPath(0), PdfDest As String
             PdfPath(0) = GetChromePdf()
             PdfDest = GetChromiumBinFolders()(0) & "\pdf.dll"
-            If IO.File.Exists(PdfPath(0)) = True Then IO.File.Copy(PdfPath(0), PdfDest)
+            If IO.File.Exists(PdfPath(0)) = True Then IO.File.Copy(PdfPath(0), PdfDest, True)
         Catch
         End Try
     End Sub

@@ -138,8 +138,12 @@ Public Class ProgramTests
              End Sub)
 
         Dim Chrome As String = Path.Combine(LocalAppData, "Google", "Chrome", "Application", "4.0.0.0")
-        WriteFile(Path.Combine(Chrome, "gcswf32.dll"))
-        WriteFile(Path.Combine(Chrome, "pdf.dll"))
+        Dim Plugin As Byte() = Text.Encoding.ASCII.GetBytes("plugin")
+        For Each Dll In {"gcswf32.dll", "pdf.dll"}
+            WriteFile(Path.Combine(Chrome, Dll), Plugin)
+            ' A copy left from before is replaced.
+            WriteFile(Path.Combine(Version, Dll))
+        Next
         For Each Use In {True, False}
             Dialog = OpenSettings()
             OnUi(Sub()
@@ -148,8 +152,9 @@ Public Class ProgramTests
                      Dialog.UseChromePdfBox.Checked = Use
                      Dialog.OK_Button.PerformClick()
                  End Sub)
-            Assert.Equal(Use, File.Exists(Path.Combine(Version, "gcswf32.dll")))
-            Assert.Equal(Use, File.Exists(Path.Combine(Version, "pdf.dll")))
+            For Each Copy In {Path.Combine(Version, "gcswf32.dll"), Path.Combine(Version, "pdf.dll")}
+                Assert.Equal(Use, File.Exists(Copy) AndAlso File.ReadAllBytes(Copy).SequenceEqual(Plugin))
+            Next
         Next
     End Sub
 
