@@ -312,8 +312,8 @@ Public Class Init
     Friend Shared Function GetStartWithWin() As Boolean
         Try
             Dim Reg As RegistryKey = Registry.CurrentUser.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\Run")
-            ' A missing entry makes ToString throw, which is reported as False.
-            Dim Value As String = Reg.GetValue("Chromium Updater").ToString()
+            ' A missing entry reads as "", which is reported as False.
+            Dim Value As String = Reg.GetValue("Chromium Updater", "").ToString()
             Reg.Close()
             Return If(Value = Nothing, False, True)
         Catch
@@ -330,9 +330,8 @@ Public Class Init
                     ' startup.
                     Reg.SetValue("Chromium Updater", String.Format("""{0}\ChromiumUpdater\chromeupd.exe"" -autorun -silent", GetLocalAppData()))
                 Case Else
-                    ' DeleteValue throws when no entry exists; the Catch makes turning autostart
-                    ' off a no-op in that case.
-                    Reg.DeleteValue("Chromium Updater")
+                    ' Turning autostart off when no entry exists is a no-op.
+                    Reg.DeleteValue("Chromium Updater", False)
             End Select
             Reg.Close()
         Catch

@@ -416,7 +416,7 @@ Public Class Main
         Const StatusBoxMaxLineCount As Integer = 2048
 
         If StatusBoxText.Length > StatusBoxMaxLineCount Then _
-            StatusBoxText = StatusBoxText.Substring(0, StatusBoxMaxLineCount - 1)
+            StatusBoxText = StatusBoxText.Substring(0, StatusBoxMaxLineCount)
 
         Try
             ' InvokeRequired compares the thread ID of the calling thread to the thread ID of the parent thread, 
