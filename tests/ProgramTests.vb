@@ -139,7 +139,8 @@ Public Class ProgramTests
 
         Dim Chrome As String = Path.Combine(LocalAppData, "Google", "Chrome", "Application", "4.0.0.0")
         Dim Plugin As Byte() = Text.Encoding.ASCII.GetBytes("plugin")
-        For Each Dll In {"gcswf32.dll", "pdf.dll"}
+        Dim Plugins As String() = {"gcswf32.dll", "pdf.dll"}
+        For Each Dll In Plugins
             WriteFile(Path.Combine(Chrome, Dll), Plugin)
             ' A copy left from before is replaced.
             WriteFile(Path.Combine(Version, Dll))
@@ -152,7 +153,8 @@ Public Class ProgramTests
                      Dialog.UseChromePdfBox.Checked = Use
                      Dialog.OK_Button.PerformClick()
                  End Sub)
-            For Each Copy In {Path.Combine(Version, "gcswf32.dll"), Path.Combine(Version, "pdf.dll")}
+            For Each Dll In Plugins
+                Dim Copy As String = Path.Combine(Version, Dll)
                 Assert.Equal(Use, File.Exists(Copy) AndAlso File.ReadAllBytes(Copy).SequenceEqual(Plugin))
             Next
         Next
