@@ -315,7 +315,7 @@ Public Class Init
             ' A missing entry reads as "", which is reported as False.
             Dim Value As String = Reg.GetValue("Chromium Updater", "").ToString()
             Reg.Close()
-            Return If(Value = Nothing, False, True)
+            Return Value <> Nothing
         Catch
             Return False
         End Try

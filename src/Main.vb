@@ -33,7 +33,7 @@ Public Class Main
         ' Check to see if there is an update to install. 
         ' This would happen if the application is restarted or is installed WHILE THE NOTIFY ICON IS IN USE
         ' (such cases can leave an update downloaded).
-        SetUpdateToInstall(If(GetDownloadedBuild() > InstalledBuildNum, True, False))
+        SetUpdateToInstall(GetDownloadedBuild() > InstalledBuildNum)
 
         ' Reset next check time so that the updater checks on program start
         If GetCheckOnProgramStart() = True Then ResetNextCheck(0)

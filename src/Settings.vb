@@ -125,13 +125,13 @@ Public Class Settings
 
     Private Sub OK_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles OK_Button.Click
         'Save changes only if they actually were made.
-        Dim ChangeSettings As Boolean = If((PrevSource <> ChooseSource.SelectedIndex) _
+        Dim ChangeSettings As Boolean = (PrevSource <> ChooseSource.SelectedIndex) _
                                            Or (PrevUpdateInterval <> ChooseInterval.SelectedIndex) _
                                            Or (PrevStartWithWin <> StartWithWinBox.Checked) _
                                            Or (PrevCheckOnProgramStart <> CheckOnProgramStartBox.Checked) _
                                            Or (PrevQuitAfterUpdate <> QuitAfterUpdateBox.Checked) _
                                            Or (PrevUseChromeFlash <> UseChromeFlashBox.Checked) _
-                                           Or (PrevUseChromePdf <> UseChromePdfBox.Checked), True, False)
+                                           Or (PrevUseChromePdf <> UseChromePdfBox.Checked)
 
         If ChangeSettings = True Then
             '0 = Continuous; 1 = Snapshot
