@@ -407,7 +407,7 @@ Public Class Init
     End Sub
 
     Friend Shared Function GetChromeFlash() As String
-        Dim FlashPath As String() = New String(0) {}
+        Dim FlashPath As String()
         Try
             FlashPath = System.IO.Directory.GetFiles(GetLocalAppData() + "\Google\Chrome", "gcswf32.dll", IO.SearchOption.AllDirectories)
             ' Only the first match is used. An empty result makes the index throw, which returns
@@ -452,7 +452,7 @@ Public Class Init
     End Sub
 
     Friend Shared Function GetChromePdf() As String
-        Dim PdfPath As String() = New String(0) {}
+        Dim PdfPath As String()
         Try
             PdfPath = System.IO.Directory.GetFiles(GetLocalAppData() + "\Google\Chrome", "pdf.dll", IO.SearchOption.AllDirectories)
             Return PdfPath(0)

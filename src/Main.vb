@@ -159,7 +159,7 @@ Public Class Main
         Dim SetupProcess As Process
 
         ' Build location for Chromium's setup file
-        ChromiumInstaller = GetTempPath() & "\" & "mini_installer.exe"
+        ChromiumInstaller = GetTempPath() & "\mini_installer.exe"
 
         ' Update the GUI to reflect the change in updater state
         UpdateStatusText(StatusID:=3)
@@ -278,20 +278,20 @@ Public Class Main
 
     Friend Shared Sub CopyFlashToChromium()
         Try
-            Dim GcswfPath(0), GcswfDest As String
-            GcswfPath(0) = GetChromeFlash()
+            Dim GcswfPath, GcswfDest As String
+            GcswfPath = GetChromeFlash()
             GcswfDest = GetChromiumBinFolders()(0) & "\gcswf32.dll"
-            If IO.File.Exists(GcswfPath(0)) = True Then IO.File.Copy(GcswfPath(0), GcswfDest, True)
+            If IO.File.Exists(GcswfPath) = True Then IO.File.Copy(GcswfPath, GcswfDest, True)
         Catch
         End Try
     End Sub
 
     Friend Shared Sub DeleteFlashFromChromium()
         Try
-            Dim GcswfPath(0) As String
-            GcswfPath = GetChromiumBinFolders()
+            Dim BinFolders() As String
+            BinFolders = GetChromiumBinFolders()
             Dim GcswfFullPath As String
-            GcswfFullPath = GcswfPath(0) & "\gcswf32.dll"
+            GcswfFullPath = BinFolders(0) & "\gcswf32.dll"
             If IO.File.Exists(GcswfFullPath) = True Then _
                 IO.File.Delete(GcswfFullPath)
         Catch
@@ -300,20 +300,20 @@ Public Class Main
 
     Friend Shared Sub CopyPdfToChromium()
         Try
-            Dim PdfPath(0), PdfDest As String
-            PdfPath(0) = GetChromePdf()
+            Dim PdfPath, PdfDest As String
+            PdfPath = GetChromePdf()
             PdfDest = GetChromiumBinFolders()(0) & "\pdf.dll"
-            If IO.File.Exists(PdfPath(0)) = True Then IO.File.Copy(PdfPath(0), PdfDest, True)
+            If IO.File.Exists(PdfPath) = True Then IO.File.Copy(PdfPath, PdfDest, True)
         Catch
         End Try
     End Sub
 
     Friend Shared Sub DeletePdfFromChromium()
         Try
-            Dim PdfPath(0) As String
-            PdfPath = GetChromiumBinFolders()
+            Dim BinFolders() As String
+            BinFolders = GetChromiumBinFolders()
             Dim PdfFullPath As String
-            PdfFullPath = PdfPath(0) & "\pdf.dll"
+            PdfFullPath = BinFolders(0) & "\pdf.dll"
             If IO.File.Exists(PdfFullPath) = True Then _
                 IO.File.Delete(PdfFullPath)
         Catch
