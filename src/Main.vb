@@ -108,7 +108,7 @@ Public Class Main
     End Sub
 
     Private Sub DownloadUpdate()
-        Dim LatestBuildNum, ProgressVal, ProgressMax As Integer
+        Dim LatestBuildNum As Integer
         LatestBuildNum = GetLatestBuild()
 
         ' Disable the 'Check for update' button while the download is in progress
@@ -118,10 +118,8 @@ Public Class Main
         ' Continue to download the update whilst there is network access (if network access is lost, local download vars will be reinitialised by the setter)
         ' (http module uses a generic read function and will restart downloads, progress will be updated automatically)
         While GetDownloadInProgress()
-            ProgressVal = DownloadStats(0)
-            ProgressMax = DownloadStats(1)
             DownloadStats = DownloadItem(GetDownloadURL(LatestBuildNum), _
-                                         "mini_installer.exe", GetTempPath, True, ProgressVal, ProgressMax)
+                                         "mini_installer.exe", GetTempPath, True, DownloadStats(0), DownloadStats(1))
         End While
 
         ' Return execution to the main thread
