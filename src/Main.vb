@@ -441,7 +441,7 @@ Public Class Main
                 StatusText = String.Format("Downloading Update: {0}% done...", GetDownloadStatus())
 
             Case 2
-                StatusText = String.Format("There is an update available!{0}Close Chromium to install.", Convert.ToChar(13))
+                StatusText = String.Format("There is an update available!{0}Close Chromium to install.", vbCr)
 
             Case 3
                 StatusText = "Installing Update..."
