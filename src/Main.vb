@@ -541,7 +541,7 @@ Public Class Main
         NotifyIcon.Dispose()
     End Sub
 
-    Private Sub Sleep(ByVal dwMilliseconds As Integer)
-        System.Threading.Thread.Sleep(dwMilliseconds)
+    Private Sub Sleep(ByVal Milliseconds As Integer)
+        System.Threading.Thread.Sleep(Milliseconds)
     End Sub
 End Class
