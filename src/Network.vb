@@ -58,7 +58,6 @@ Public Class Network
                 End Using
             Else
                 If ProgressVal = 0 Then
-                    SetDownloadInProgress(True)
                     DownloadResponse = Net.WebRequest.Create(URL).GetResponse()
                     DownloadStream = DownloadResponse.GetResponseStream()
                     DownloadFile = IO.File.Create(Path & "\" & FileName)
